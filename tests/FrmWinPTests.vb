@@ -1,0 +1,122 @@
+''' <summary>
+''' The jobs of WinPrint, through FrmWinP as the program runs it. Needs a display (Xvfb), CUPS-PDF
+''' as the default printer, and pdftoppm and xdotool.
+''' </summary>
+Public Class FrmWinPTests
+    ' FrmWinP keeps WinPset.ini beside the running executable, here the NUnit agent's.
+    ReadOnly IniPath As String = Path.Combine(Application.StartupPath, "WinPset.ini")
+
+    <SetUp, TearDown> Public Sub RemoveIni()
+        File.Delete(IniPath)
+    End Sub
+
+    Private Sub WriteIni(ParamArray lines As String())
+        File.WriteAllText(IniPath, "[PrintOption]" & vbCrLf & String.Join(vbCrLf, lines) & vbCrLf)
+    End Sub
+
+    Private Function Start() As WinPrint.FrmWinP
+        Dim f As New WinPrint.FrmWinP
+        f.Show()
+        Return f
+    End Function
+
+    Private Function Labels(f As WinPrint.FrmWinP) As String
+        Return String.Join(" ", f.TopMrg.Text, f.LeftMrg.Text, f.BtmMrg.Text, f.RightMrg.Text)
+    End Function
+
+    ' Runs action on the first tick of the message loop after the form of that type shows, as a
+    ' modal dialog started by click waits; returns what click left behind.
+    Private Sub WhileShown(formType As String, action As Action(Of Form), click As Action)
+        Dim t As New Timer With {.Interval = 300}
+        Dim failure As Exception = Nothing
+        AddHandler t.Tick, Sub()
+                               For Each shown As Form In Application.OpenForms
+                                   If shown.GetType().Name = formType AndAlso shown.Visible Then
+                                       t.Stop()
+                                       Try
+                                           action(shown)
+                                       Catch ex As Exception
+                                           failure = ex
+                                       End Try
+                                       shown.Close()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        click()
+        t.Dispose()
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+
+    <Test> Public Sub StartReadsTheIni()
+        WriteIni("TopM=12.7", "LeftM=5", "BtmM=20", "RightM=30", "PLandscape=2", "Sratio=1")
+        Using f = Start()
+            Assert.AreEqual("12 5 20 30", Labels(f))
+            Assert.IsTrue(f.LandscapeCheck.Checked)
+            Assert.IsTrue(f.RatioCheck.Checked)
+            Assert.IsTrue(f.MenuScreenRatio.Checked)
+            Assert.IsFalse(f.MenuPaperRatio.Checked)
+        End Using
+    End Sub
+
+    <TestCase(False), TestCase(True)> Public Sub StartGivesTheDefaults(emptyKeys As Boolean)
+        If emptyKeys Then WriteIni("TopM=", "LeftM=", "BtmM=", "RightM=", "PLandscape=", "Sratio=")
+        Using f = Start()
+            Assert.AreEqual("0 0 0 0", Labels(f))
+            Assert.IsFalse(f.LandscapeCheck.Checked)
+            Assert.IsFalse(f.RatioCheck.Checked)
+            Assert.IsFalse(f.MenuScreenRatio.Checked)
+            Assert.IsTrue(f.MenuPaperRatio.Checked)
+        End Using
+    End Sub
+
+    <Test> Public Sub EndWritesTheIniAndTheNextStartReadsItBack()
+        WriteIni("TopM=1", "", "[Other]", "TopM=kept")
+        Dim f = Start()
+        f.TopMrg.Text = "7"
+        f.LeftMrg.Text = "8"
+        f.BtmMrg.Text = "9"
+        f.RightMrg.Text = "10"
+        f.LandscapeCheck.Checked = True
+        f.MenuScreenRatio.PerformClick()
+        f.MenuEnd.PerformClick()
+        Assert.IsTrue(f.IsDisposed)
+        Dim ini = File.ReadAllText(IniPath)
+        StringAssert.EndsWith(vbCrLf & "[Other]" & vbCrLf & "TopM=kept" & vbCrLf, ini)
+        StringAssert.DoesNotContain("TopM=1" & vbCrLf, ini)
+        Using again = Start()
+            Assert.AreEqual("7 8 9 10", Labels(again))
+            Assert.IsTrue(again.LandscapeCheck.Checked)
+            Assert.IsTrue(again.RatioCheck.Checked)
+        End Using
+    End Sub
+
+    <Test> Public Sub OutputModeSetsTheCheckAndTheMenu()
+        Using f = Start()
+            f.MenuScreenRatio.PerformClick()
+            Assert.AreEqual({True, True, False}, {f.RatioCheck.Checked, f.MenuScreenRatio.Checked, f.MenuPaperRatio.Checked})
+            f.MenuPaperRatio.PerformClick()
+            Assert.AreEqual({False, False, True}, {f.RatioCheck.Checked, f.MenuScreenRatio.Checked, f.MenuPaperRatio.Checked})
+        End Using
+    End Sub
+
+    <Test> Public Sub PageSetupShowsAndTakesOrientationAndMargins()
+        WriteIni("TopM=10", "LeftM=20", "BtmM=30", "RightM=40", "PLandscape=0")
+        Using f = Start()
+            ' The dialog's page settings are the form's PrintDocument1's; Mono's dialog shows
+            ' the margins in millimetres.
+            Dim shown As PageSettings = Nothing
+            WhileShown("DialogForm", Sub(dialog)
+                                         shown = CType(f.PrintDocument1.DefaultPageSettings.Clone(), PageSettings)
+                                         CType(dialog.Controls.Find("radio_landscape", True)(0), RadioButton).Checked = True
+                                         dialog.Controls.Find("textbox_left", True)(0).Text = "20"
+                                         CType(dialog.Controls.Find("button_ok", True)(0), Button).PerformClick()
+                                     End Sub, AddressOf f.MenuPageSetup.PerformClick)
+            Assert.IsFalse(shown.Landscape)
+            Assert.AreEqual(New Margins(200, 400, 100, 300), shown.Margins)
+            Assert.IsTrue(f.LandscapeCheck.Checked)
+            Assert.AreEqual("25 20 76 102", Labels(f))
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,43 @@
+#!/bin/sh
+# ./winprint.sh start  builds and starts WinPrint.
+# ./winprint.sh test   builds WinPrint and its tests and runs the tests.
+# Both first install what is missing from Debian's packages and make CUPS-PDF the default
+# printer, and run on an Xvfb display of their own where DISPLAY is unset.
+set -e
+cd "$(dirname "$0")"
+[ "$(id -u)" = 0 ] || sudo=sudo
+missing=
+for p in mono-runtime libmono-system-windows-forms4.0-cil libgdiplus libmono-system-runtime4.0-cil \
+         xvfb xdotool cups printer-driver-cups-pdf poppler-utils; do
+    dpkg -s $p >/dev/null 2>&1 || missing="$missing $p"
+done
+if [ -n "$missing" ]; then
+    $sudo apt-get update -q
+    $sudo apt-get install -y -q $missing
+fi
+pgrep -x cupsd >/dev/null || $sudo cupsd
+until lpstat -r | grep -q "is running"; do sleep 1; done
+lpstat -p PDF >/dev/null 2>&1 || $sudo lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+lpstat -d | grep -q ": PDF$" || $sudo lpadmin -d PDF
+
+if [ -z "$DISPLAY" ]; then
+    n=99
+    while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
+    Xvfb :$n -screen 0 1280x800x24 >/dev/null 2>&1 &
+    trap "kill $!" EXIT
+    export DISPLAY=:$n
+    echo "DISPLAY=:$n"
+    sleep 1
+fi
+case "$1" in
+start)
+    dotnet build -v q --nologo src
+    src/bin/Debug/net48/WinPrint src/bin/Debug/net48/WinPrint.exe ;;
+test)
+    dotnet build -v q --nologo tests
+    mono ~/.nuget/packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe --noresult \
+        tests/bin/Debug/net48/WinPrint.Tests.dll ;;
+*)
+    echo "usage: $0 start|test" >&2
+    exit 2 ;;
+esac
