@@ -21,13 +21,15 @@ lpstat -p PDF >/dev/null 2>&1 || $sudo lpadmin -p PDF -v cups-pdf:/ -E -m lsb/us
 lpstat -d | grep -q ": PDF$" || $sudo lpadmin -d PDF
 
 if [ -z "$DISPLAY" ]; then
-    n=99
-    while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
-    Xvfb :$n -screen 0 1280x800x24 >/dev/null 2>&1 &
+    # Xvfb takes a free display and names it on the pipe once it is ready.
+    pipe=$(mktemp -u)
+    mkfifo "$pipe"
+    Xvfb -displayfd 3 -screen 0 1280x800x24 3>"$pipe" >/dev/null 2>&1 &
     trap "kill $!" EXIT
+    read n <"$pipe"
+    rm "$pipe"
     export DISPLAY=:$n
     echo "DISPLAY=:$n"
-    sleep 1
 fi
 case "$1" in
 start)

@@ -152,15 +152,13 @@ Friend Class FrmWinP
             Clipboard.Clear()
         End While
 
-        ' bmp is disposed at End Using, so wimg has to come from the clipboard's copy. The user's
-        ' clipboard content is replaced by the capture.
-        Using bmp As New Bitmap(ScreenSize.Width, ScreenSize.Height)
-            Using g As Graphics = Graphics.FromImage(bmp)
-                g.CopyFromScreen(0, 0, 0, 0, ScreenSize)
-                Clipboard.SetImage(bmp)
-            End Using
+        ' wimg holds the capture itself and stays undisposed, as the clipboard may keep a reference
+        ' to it rather than a copy. The user's clipboard content is replaced by the capture.
+        wimg = New Bitmap(ScreenSize.Width, ScreenSize.Height)
+        Using g As Graphics = Graphics.FromImage(wimg)
+            g.CopyFromScreen(0, 0, 0, 0, ScreenSize)
+            Clipboard.SetImage(wimg)
         End Using
-        wimg = Clipboard.GetImage
         PrintDocument1 = New PrintDocument
         ' 印刷設定
         PrintDocument1.DefaultPageSettings.Landscape = LandscapeCheck.Checked
@@ -169,6 +167,12 @@ Friend Class FrmWinP
             ' Only the paper size is taken over; margins are applied in PrintDocument1_PrintPage
             ' from the labels.
             PrintDocument1.DefaultPageSettings.PaperSize = PageSetupDialog1.PageSettings.PaperSize
+        End If
+        ' Mono's preview draws every page upright in the paper size, so there a landscape page
+        ' gets the paper size turned instead.
+        If LandscapeCheck.Checked And Not IsNothing(Type.GetType("Mono.Runtime")) Then
+            PrintDocument1.DefaultPageSettings.Landscape = False
+            PrintDocument1.DefaultPageSettings.PaperSize = New PaperSize("Landscape", PrintDocument1.DefaultPageSettings.PaperSize.Height, PrintDocument1.DefaultPageSettings.PaperSize.Width)
         End If
         AddHandler PrintDocument1.PrintPage, AddressOf Me.PrintDocument1_PrintPage
 
@@ -205,13 +209,11 @@ Friend Class FrmWinP
             Clipboard.Clear()
         End While
 
-        Using bmp As New Bitmap(ScreenSize.Width, ScreenSize.Height)
-            Using g As Graphics = Graphics.FromImage(bmp)
-                g.CopyFromScreen(0, 0, 0, 0, ScreenSize)
-                Clipboard.SetImage(bmp)
-            End Using
+        wimg = New Bitmap(ScreenSize.Width, ScreenSize.Height)
+        Using g As Graphics = Graphics.FromImage(wimg)
+            g.CopyFromScreen(0, 0, 0, 0, ScreenSize)
+            Clipboard.SetImage(wimg)
         End Using
-        wimg = Clipboard.GetImage
         '部数設定
         cpys = PrintDialog1.PrinterSettings.DefaultPageSettings.PrinterSettings.Copies
         PrintDocument1 = New PrintDocument
@@ -246,7 +248,7 @@ Friend Class FrmWinP
         Dim w, h, x, y As Single
         Dim rw, rh As Short
         '用紙サイズ取得
-        If PreviewFlg = True Then
+        If PreviewFlg = True Or PrintDocument1.DefaultPageSettings.PrintableArea.IsEmpty Then
             ' rh feeds the width and rw the height below. PaperSize is stated in portrait terms,
             ' so in landscape its Height runs across.
             If PrintDocument1.DefaultPageSettings.Landscape = True Then
@@ -297,7 +299,8 @@ Friend Class FrmWinP
         e.Graphics.DrawImage(wimg, printRectangle)
 
         ' Only the first page drawn after the preview starts uses the paper size. Any later
-        ' PrintPage, such as printing from the preview window, uses the printable area.
+        ' PrintPage, such as printing from the preview window, uses the printable area, or the
+        ' paper size where the printable area is empty.
         PreviewFlg = False
     End Sub
 

@@ -119,4 +119,92 @@ Public Class FrmWinPTests
             Assert.AreEqual("25 20 76 102", Labels(f))
         End Using
     End Sub
+
+    ' Margins as the labels hold them; PrintPage takes them as hundredths of an inch.
+    ReadOnly Margins As String() = {"TopM=60", "LeftM=40", "BtmM=120", "RightM=80"}
+
+    ' Shows a red form over the whole screen, for the capture, while the test runs.
+    Private Function RedScreen() As Form
+        Dim red As New Form With {.FormBorderStyle = FormBorderStyle.None, .BackColor = Color.Red,
+                                  .StartPosition = FormStartPosition.Manual, .Bounds = Screen.PrimaryScreen.Bounds}
+        red.Show()
+        Application.DoEvents()
+        Return red
+    End Function
+
+    ' Checks that picture shows a page with the red capture placed by the layout rules: at the
+    ' margins, in the screen's proportions or filling the area inside them.
+    Private Sub AssertPage(picture As Bitmap, landscape As Boolean, screenRatio As Boolean, paper As PaperSize)
+        Dim page = Box(picture, Function(c) c.R > 200)
+        Dim red = Box(picture, Function(c) c.R > 200 AndAlso c.G < 80 AndAlso c.B < 80)
+        Dim across = If(landscape, paper.Height, paper.Width), down = If(landscape, paper.Width, paper.Height)
+        Dim w As Single = across - 40 - 80, h As Single = down - 60 - 120
+        If screenRatio Then
+            Dim k = Math.Min(w / Screen.PrimaryScreen.Bounds.Width, h / Screen.PrimaryScreen.Bounds.Height)
+            w = Screen.PrimaryScreen.Bounds.Width * k
+            h = Screen.PrimaryScreen.Bounds.Height * k
+        End If
+        Dim scale = page.Width / across
+        Dim tolerance = 3 / scale
+        Assert.AreEqual(down, page.Height / scale, tolerance, "page height")
+        Assert.AreEqual(40, (red.X - page.X) / scale, tolerance, "left")
+        Assert.AreEqual(60, (red.Y - page.Y) / scale, tolerance, "top")
+        Assert.AreEqual(w, red.Width / scale, tolerance, "width")
+        Assert.AreEqual(h, red.Height / scale, tolerance, "height")
+    End Sub
+
+    Private Function Box(picture As Bitmap, match As Func(Of Color, Boolean)) As Rectangle
+        Dim left = picture.Width, top = picture.Height, right = -1, bottom = -1
+        For y = 0 To picture.Height - 1
+            For x = 0 To picture.Width - 1
+                If match(picture.GetPixel(x, y)) Then
+                    left = Math.Min(left, x)
+                    top = Math.Min(top, y)
+                    right = Math.Max(right, x)
+                    bottom = Math.Max(bottom, y)
+                End If
+            Next
+        Next
+        Return Rectangle.FromLTRB(left, top, right + 1, bottom + 1)
+    End Function
+
+    <TestCase(False, True), TestCase(False, False), TestCase(True, False)>
+    Public Sub PreviewShowsTheCaptureAtTheMargins(landscape As Boolean, screenRatio As Boolean)
+        WriteIni(Margins.Concat({"PLandscape=" & -CInt(landscape), "Sratio=" & -CInt(screenRatio)}).ToArray())
+        Using red = RedScreen(), f = Start()
+            Dim shot As Bitmap = Nothing
+            WhileShown("PrintPreviewDialog", Sub(dialog)
+                                                 Application.DoEvents()
+                                                 Dim area = f.PrintPreviewDialog1.PrintPreviewControl.RectangleToScreen(f.PrintPreviewDialog1.PrintPreviewControl.ClientRectangle)
+                                                 shot = New Bitmap(area.Width, area.Height)
+                                                 Graphics.FromImage(shot).CopyFromScreen(area.Location, Point.Empty, area.Size)
+                                             End Sub, AddressOf f.MenuPrintPreview.PerformClick)
+            Assert.IsTrue(f.Visible)
+            AssertPage(shot, landscape, screenRatio, f.PrintDocument1.DefaultPageSettings.PaperSize)
+        End Using
+    End Sub
+
+    <Test> Public Sub PrintPrintsTheCaptureAndEnds()
+        WriteIni(Margins)
+        Dim pdfs = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim before = Date.Now
+        Using red = RedScreen()
+            Dim f = Start()
+            Dim paper = f.PrintDocument1.DefaultPageSettings.PaperSize
+            f.PrintButton.PerformClick()
+            Assert.IsTrue(f.IsDisposed)
+            StringAssert.Contains("Sratio=0", File.ReadAllText(IniPath))
+            Dim pdf As FileInfo = Nothing
+            While pdf Is Nothing AndAlso Date.Now < before.AddSeconds(60)
+                Threading.Thread.Sleep(500)
+                pdf = New DirectoryInfo(pdfs).GetFiles("*.pdf").FirstOrDefault(Function(p) p.LastWriteTime > before)
+            End While
+            Assert.IsNotNull(pdf, "no PDF in " & pdfs)
+            Dim png = Path.Combine(Path.GetTempPath(), "WinPrintPage")
+            Process.Start("pdftoppm", "-png -r 30 -singlefile """ & pdf.FullName & """ " & png).WaitForExit()
+            Using page As New Bitmap(png & ".png")
+                AssertPage(page, False, False, paper)
+            End Using
+        End Using
+    End Sub
 End Class
