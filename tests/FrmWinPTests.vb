@@ -207,4 +207,31 @@ Public Class FrmWinPTests
             End Using
         End Using
     End Sub
+
+    Private Function VisibleWindows() As Integer
+        Dim xdotool = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name ^WinPrint$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim found = xdotool.StandardOutput.ReadToEnd()
+        xdotool.WaitForExit()
+        Return found.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+    End Function
+
+    <Test> Public Sub SecondStartEndsAtOnce()
+        ' As the start command runs it: under the copy of Mono's runtime named WinPrint.
+        Dim runtime = Path.Combine(TestContext.CurrentContext.TestDirectory, "WinPrint")
+        Using first = Process.Start(runtime, runtime & ".exe")
+            Try
+                Dim until = Date.Now.AddSeconds(30)
+                While VisibleWindows() = 0 AndAlso Date.Now < until
+                    Threading.Thread.Sleep(300)
+                End While
+                Using second = Process.Start(runtime, runtime & ".exe")
+                    Assert.IsTrue(second.WaitForExit(10000), "the second start still runs")
+                End Using
+                Assert.IsFalse(first.HasExited)
+                Assert.AreEqual(1, VisibleWindows())
+            Finally
+                first.Kill()
+            End Try
+        End Using
+    End Sub
 End Class
