@@ -9,7 +9,7 @@ cd "$(dirname "$0")"
 missing=
 for p in mono-runtime libmono-system-windows-forms4.0-cil libgdiplus libmono-system-runtime4.0-cil \
          xvfb xdotool cups printer-driver-cups-pdf poppler-utils; do
-    dpkg -s $p >/dev/null 2>&1 || missing="$missing $p"
+    dpkg-query -W -f '${Status}' $p 2>/dev/null | grep -q "ok installed" || missing="$missing $p"
 done
 if [ -n "$missing" ]; then
     $sudo apt-get update -q
