@@ -24,8 +24,8 @@ Public Class FrmWinPTests
         Return String.Join(" ", f.TopMrg.Text, f.LeftMrg.Text, f.BtmMrg.Text, f.RightMrg.Text)
     End Function
 
-    ' Runs action on the first tick of the message loop after the form of that type shows, as a
-    ' modal dialog started by click waits; returns what click left behind.
+    ' Calls click, which opens a modal dialog, runs action on that dialog (a form of the type
+    ' named) once it shows, then closes it; rethrows what action threw.
     Private Sub WhileShown(formType As String, action As Action(Of Form), click As Action)
         Dim t As New Timer With {.Interval = 300}
         Dim failure As Exception = Nothing
