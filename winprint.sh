@@ -17,7 +17,7 @@ if [ -n "$missing" ]; then
 fi
 pgrep -x cupsd >/dev/null || $sudo cupsd
 until lpstat -r | grep -q "is running"; do sleep 1; done
-lpstat -p PDF >/dev/null 2>&1 || $sudo lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+lpstat -p PDF >/dev/null 2>&1 || $sudo lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd
 lpstat -d | grep -q ": PDF$" || $sudo lpadmin -d PDF
 
 if [ -z "$DISPLAY" ]; then
