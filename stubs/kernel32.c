@@ -95,20 +95,16 @@ int GetPrivateProfileStringA(const char *lpAppName, const char *lpKeyName, const
     char *path = unix_path(lpFileName);
     long n, at[4];
     char *d = read_file(path, &n);
-    const char *src = lpDefault ? lpDefault : "";
+    const char *src = lpDefault;
     long len = strlen(src);
     if (find(d, n, lpAppName, lpKeyName, at) == 2) {
         src = d + at[2];
         len = at[3] - at[2];
     }
-    if (nSize <= 0)
-        len = 0;
-    else {
-        if (len > nSize - 1)
-            len = nSize - 1;
-        memcpy(lpReturnedString, src, len);
-        lpReturnedString[len] = '\0';
-    }
+    if (len > nSize - 1)
+        len = nSize - 1;
+    memcpy(lpReturnedString, src, len);
+    lpReturnedString[len] = '\0';
     free(d);
     free(path);
     return (int)len;
