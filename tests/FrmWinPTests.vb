@@ -24,6 +24,11 @@ Public Class FrmWinPTests
         Return String.Join(" ", f.TopMrg.Text, f.LeftMrg.Text, f.BtmMrg.Text, f.RightMrg.Text)
     End Function
 
+    ' LandscapeCheck, RatioCheck, MenuScreenRatio and MenuPaperRatio.
+    Private Function Checks(f As WinPrint.FrmWinP) As Boolean()
+        Return {f.LandscapeCheck.Checked, f.RatioCheck.Checked, f.MenuScreenRatio.Checked, f.MenuPaperRatio.Checked}
+    End Function
+
     ' Calls click, which opens a modal dialog, runs action on that dialog (a form of the type
     ' named) once it shows, then closes it; rethrows what action threw.
     Private Sub WhileShown(formType As String, action As Action(Of Form), click As Action)
@@ -53,10 +58,7 @@ Public Class FrmWinPTests
         WriteIni("TopM=12.7", "LeftM=5", "BtmM=20", "RightM=30", "PLandscape=2", "Sratio=1")
         Using f = Start()
             Assert.AreEqual("12 5 20 30", Labels(f))
-            Assert.IsTrue(f.LandscapeCheck.Checked)
-            Assert.IsTrue(f.RatioCheck.Checked)
-            Assert.IsTrue(f.MenuScreenRatio.Checked)
-            Assert.IsFalse(f.MenuPaperRatio.Checked)
+            Assert.AreEqual({True, True, True, False}, Checks(f))
         End Using
     End Sub
 
@@ -64,10 +66,7 @@ Public Class FrmWinPTests
         If emptyKeys Then WriteIni("TopM=", "LeftM=", "BtmM=", "RightM=", "PLandscape=", "Sratio=")
         Using f = Start()
             Assert.AreEqual("0 0 0 0", Labels(f))
-            Assert.IsFalse(f.LandscapeCheck.Checked)
-            Assert.IsFalse(f.RatioCheck.Checked)
-            Assert.IsFalse(f.MenuScreenRatio.Checked)
-            Assert.IsTrue(f.MenuPaperRatio.Checked)
+            Assert.AreEqual({False, False, False, True}, Checks(f))
         End Using
     End Sub
 
@@ -87,17 +86,16 @@ Public Class FrmWinPTests
         StringAssert.DoesNotContain("TopM=1" & vbCrLf, ini)
         Using again = Start()
             Assert.AreEqual("7 8 9 10", Labels(again))
-            Assert.IsTrue(again.LandscapeCheck.Checked)
-            Assert.IsTrue(again.RatioCheck.Checked)
+            Assert.AreEqual({True, True, True, False}, Checks(again))
         End Using
     End Sub
 
     <Test> Public Sub OutputModeSetsTheCheckAndTheMenu()
         Using f = Start()
             f.MenuScreenRatio.PerformClick()
-            Assert.AreEqual({True, True, False}, {f.RatioCheck.Checked, f.MenuScreenRatio.Checked, f.MenuPaperRatio.Checked})
+            Assert.AreEqual({False, True, True, False}, Checks(f))
             f.MenuPaperRatio.PerformClick()
-            Assert.AreEqual({False, False, True}, {f.RatioCheck.Checked, f.MenuScreenRatio.Checked, f.MenuPaperRatio.Checked})
+            Assert.AreEqual({False, False, False, True}, Checks(f))
         End Using
     End Sub
 
