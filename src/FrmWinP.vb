@@ -87,10 +87,10 @@ Friend Class FrmWinP
         PageSetupDialog1.Document = Me.PrintDocument1
         PageSetupDialog1.PageSettings.Landscape = LandscapeCheck.Checked
         '印刷位置を設定
-        PageSetupDialog1.PageSettings.Margins.Left = CDbl(LeftMrg.Text) * 10
-        PageSetupDialog1.PageSettings.Margins.Top = CDbl(TopMrg.Text) * 10 ' ミリでないとダメ？
-        PageSetupDialog1.PageSettings.Margins.Right = CDbl(RightMrg.Text) * 10
-        PageSetupDialog1.PageSettings.Margins.Bottom = CDbl(BtmMrg.Text) * 10
+        PageSetupDialog1.PageSettings.Margins.Left = CDbl(LeftMrg.Text) / 0.254
+        PageSetupDialog1.PageSettings.Margins.Top = CDbl(TopMrg.Text) / 0.254 ' ミリを0.01インチに
+        PageSetupDialog1.PageSettings.Margins.Right = CDbl(RightMrg.Text) / 0.254
+        PageSetupDialog1.PageSettings.Margins.Bottom = CDbl(BtmMrg.Text) / 0.254
 
     End Sub
 
@@ -101,10 +101,10 @@ Friend Class FrmWinP
         'PageSetupDialogで前の設定値を初期表示
         PageSetupDialog1.PageSettings.Landscape = LandscapeCheck.Checked
         '印刷位置を設定
-        PageSetupDialog1.PageSettings.Margins.Left = CDbl(LeftMrg.Text) * 10
-        PageSetupDialog1.PageSettings.Margins.Top = CDbl(TopMrg.Text) * 10
-        PageSetupDialog1.PageSettings.Margins.Right = CDbl(RightMrg.Text) * 10
-        PageSetupDialog1.PageSettings.Margins.Bottom = CDbl(BtmMrg.Text) * 10
+        PageSetupDialog1.PageSettings.Margins.Left = CDbl(LeftMrg.Text) / 0.254
+        PageSetupDialog1.PageSettings.Margins.Top = CDbl(TopMrg.Text) / 0.254
+        PageSetupDialog1.PageSettings.Margins.Right = CDbl(RightMrg.Text) / 0.254
+        PageSetupDialog1.PageSettings.Margins.Bottom = CDbl(BtmMrg.Text) / 0.254
         x = PageSetupDialog1.ShowDialog
 
         If x = System.Windows.Forms.DialogResult.OK Then
@@ -268,12 +268,12 @@ Friend Class FrmWinP
             End If
         End If
         '印刷原点(余白)
-        x = CType(Val(LeftMrg.Text) + PrintDocument1.DefaultPageSettings.PrintableArea.Location.X, Single)  '左余白(0.01"単位)
-        y = CType(Val(TopMrg.Text) + PrintDocument1.DefaultPageSettings.PrintableArea.Location.Y, Single)  '上余白(0.01"単位)
+        x = CType(Val(LeftMrg.Text) / 0.254 + PrintDocument1.DefaultPageSettings.PrintableArea.Location.X, Single)  '左余白(0.01"単位)
+        y = CType(Val(TopMrg.Text) / 0.254 + PrintDocument1.DefaultPageSettings.PrintableArea.Location.Y, Single)  '上余白(0.01"単位)
         Dim rm, bm As Single
         ' Right and bottom reuse the left and top printable offsets.
-        rm = CType(Val(RightMrg.Text) + PrintDocument1.DefaultPageSettings.PrintableArea.Location.X, Single)  '右余白(0.01"単位)
-        bm = CType(Val(BtmMrg.Text) + PrintDocument1.DefaultPageSettings.PrintableArea.Location.Y, Single)  '下余白(0.01"単位)
+        rm = CType(Val(RightMrg.Text) / 0.254 + PrintDocument1.DefaultPageSettings.PrintableArea.Location.X, Single)  '右余白(0.01"単位)
+        bm = CType(Val(BtmMrg.Text) / 0.254 + PrintDocument1.DefaultPageSettings.PrintableArea.Location.Y, Single)  '下余白(0.01"単位)
 
         '印刷幅
         If MenuPaperRatio.Checked Then '用紙比率に合わせる

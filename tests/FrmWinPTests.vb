@@ -112,14 +112,14 @@ Public Class FrmWinPTests
                                          CType(dialog.Controls.Find("button_ok", True)(0), Button).PerformClick()
                                      End Sub, AddressOf f.MenuPageSetup.PerformClick)
             Assert.IsFalse(shown.Landscape)
-            Assert.AreEqual(New Margins(200, 400, 100, 300), shown.Margins)
+            Assert.AreEqual(New Margins(79, 157, 39, 118), shown.Margins)
             Assert.IsTrue(f.LandscapeCheck.Checked)
-            Assert.AreEqual("25 20 76 102", Labels(f))
+            Assert.AreEqual("10 20 30 40", Labels(f))
         End Using
     End Sub
 
-    ' Margins as the labels hold them; PrintPage takes them as hundredths of an inch.
-    ReadOnly Margins As String() = {"TopM=60", "LeftM=40", "BtmM=120", "RightM=80"}
+    ' Margins in millimetres, as the labels hold them.
+    ReadOnly Margins As String() = {"TopM=15", "LeftM=10", "BtmM=30", "RightM=20"}
 
     ' Shows a red form over the whole screen, for the capture, while the test runs.
     Private Function RedScreen() As Form
@@ -136,7 +136,8 @@ Public Class FrmWinPTests
         Dim page = Box(picture, Function(c) c.R > 200)
         Dim red = Box(picture, Function(c) c.R > 200 AndAlso c.G < 80 AndAlso c.B < 80)
         Dim across = If(landscape, paper.Height, paper.Width), down = If(landscape, paper.Width, paper.Height)
-        Dim w As Single = across - 40 - 80, h As Single = down - 60 - 120
+        Dim left = 10 / 0.254, top = 15 / 0.254
+        Dim w As Single = across - left - 20 / 0.254, h As Single = down - top - 30 / 0.254
         If screenRatio Then
             Dim k = Math.Min(w / Screen.PrimaryScreen.Bounds.Width, h / Screen.PrimaryScreen.Bounds.Height)
             w = Screen.PrimaryScreen.Bounds.Width * k
@@ -145,8 +146,8 @@ Public Class FrmWinPTests
         Dim scale = page.Width / across
         Dim tolerance = 3 / scale
         Assert.AreEqual(down, page.Height / scale, tolerance, "page height")
-        Assert.AreEqual(40, (red.X - page.X) / scale, tolerance, "left")
-        Assert.AreEqual(60, (red.Y - page.Y) / scale, tolerance, "top")
+        Assert.AreEqual(left, (red.X - page.X) / scale, tolerance, "left")
+        Assert.AreEqual(top, (red.Y - page.Y) / scale, tolerance, "top")
         Assert.AreEqual(w, red.Width / scale, tolerance, "width")
         Assert.AreEqual(h, red.Height / scale, tolerance, "height")
     End Sub
