@@ -142,7 +142,7 @@ Friend Class FrmWinP
         ' s.
         Me.Visible = False
         timer1 = Timer
-        While Timer < timer1 + spanc
+        While Timer < timer1 + spanc And Timer > timer1 - spanc
             Application.DoEvents()
         End While
 
@@ -199,7 +199,7 @@ Friend Class FrmWinP
 
         Me.Visible = False
         timer1 = Timer
-        While Timer < timer1 + spanc
+        While Timer < timer1 + spanc And Timer > timer1 - spanc
             Application.DoEvents()
         End While
 
