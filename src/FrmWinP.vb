@@ -246,25 +246,24 @@ Friend Class FrmWinP
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim w, h, x, y As Single
-        Dim rw, rh As Short
+        Dim pageHeight, pageWidth As Short
         '用紙サイズ取得
         If PreviewFlg = True Or PrintDocument1.DefaultPageSettings.PrintableArea.IsEmpty Then
-            ' rh feeds the width and rw the height below. PaperSize is stated in portrait terms,
-            ' so in landscape its Height runs across.
+            ' PaperSize is stated in portrait terms, so in landscape its Height runs across.
             If PrintDocument1.DefaultPageSettings.Landscape = True Then
-                rw = CType(PrintDocument1.DefaultPageSettings.PaperSize.Width, Int16)
-                rh = CType(PrintDocument1.DefaultPageSettings.PaperSize.Height, Int16)
+                pageHeight = CType(PrintDocument1.DefaultPageSettings.PaperSize.Width, Int16)
+                pageWidth = CType(PrintDocument1.DefaultPageSettings.PaperSize.Height, Int16)
             Else
-                rh = CType(PrintDocument1.DefaultPageSettings.PaperSize.Width, Int16)
-                rw = CType(PrintDocument1.DefaultPageSettings.PaperSize.Height, Int16)
+                pageWidth = CType(PrintDocument1.DefaultPageSettings.PaperSize.Width, Int16)
+                pageHeight = CType(PrintDocument1.DefaultPageSettings.PaperSize.Height, Int16)
             End If
         Else
             If PrintDocument1.DefaultPageSettings.Landscape = True Then
-                rw = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Width, Int16)
-                rh = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Height, Int16)
+                pageHeight = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Width, Int16)
+                pageWidth = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Height, Int16)
             Else
-                rh = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Width, Int16)
-                rw = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Height, Int16)
+                pageWidth = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Width, Int16)
+                pageHeight = CType(PrintDocument1.DefaultPageSettings.PrintableArea.Size.Height, Int16)
             End If
         End If
         '印刷原点(余白)
@@ -278,14 +277,14 @@ Friend Class FrmWinP
         '印刷幅
         If MenuPaperRatio.Checked Then '用紙比率に合わせる
             ' Stretches the image to the area without regard to screen proportions.
-            w = CType(rh - x - rm, Single)
-            h = CType(rw - y - bm, Single)
+            w = CType(pageWidth - x - rm, Single)
+            h = CType(pageHeight - y - bm, Single)
         Else
             Dim rx, ry As Single
             ' Keeps screen proportions by taking the smaller scale. For example, 1920×1080 into
             ' 1000×700 gives rx 0.52 and ry 0.65, so the image becomes 1000×562.5.
-            rx = (rh - x - rm) / wimg.Width
-            ry = (rw - y - bm) / wimg.Height
+            rx = (pageWidth - x - rm) / wimg.Width
+            ry = (pageHeight - y - bm) / wimg.Height
             If rx > ry Then
                 w = CType(wimg.Width * ry, Single)
                 h = CType(wimg.Height * ry, Single)
