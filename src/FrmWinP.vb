@@ -277,8 +277,8 @@ Friend Class FrmWinP
         '印刷幅
         If MenuPaperRatio.Checked Then '用紙比率に合わせる
             ' Stretches the image to the area without regard to screen proportions.
-            w = CType(pageWidth - x - rm, Single)
-            h = CType(pageHeight - y - bm, Single)
+            w = pageWidth - x - rm
+            h = pageHeight - y - bm
         Else
             Dim rx, ry As Single
             ' Keeps screen proportions by taking the smaller scale. For example, 1920×1080 into
@@ -286,11 +286,11 @@ Friend Class FrmWinP
             rx = (pageWidth - x - rm) / wimg.Width
             ry = (pageHeight - y - bm) / wimg.Height
             If rx > ry Then
-                w = CType(wimg.Width * ry, Single)
-                h = CType(wimg.Height * ry, Single)
+                w = wimg.Width * ry
+                h = wimg.Height * ry
             Else
-                w = CType(wimg.Width * rx, Single)
-                h = CType(wimg.Height * rx, Single)
+                w = wimg.Width * rx
+                h = wimg.Height * rx
             End If
         End If
 
