@@ -96,8 +96,6 @@ Friend Class FrmWinP
 
     Private Sub MenuPageSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPageSetup.Click
         '--------  PageSetupDialog1
-        Dim x As System.Windows.Forms.DialogResult
-
         'PageSetupDialogで前の設定値を初期表示
         PageSetupDialog1.PageSettings.Landscape = LandscapeCheck.Checked
         '印刷位置を設定
@@ -105,9 +103,7 @@ Friend Class FrmWinP
         PageSetupDialog1.PageSettings.Margins.Top = CDbl(TopMrg.Text) / 0.254
         PageSetupDialog1.PageSettings.Margins.Right = CDbl(RightMrg.Text) / 0.254
         PageSetupDialog1.PageSettings.Margins.Bottom = CDbl(BtmMrg.Text) / 0.254
-        x = PageSetupDialog1.ShowDialog
-
-        If x = System.Windows.Forms.DialogResult.OK Then
+        If PageSetupDialog1.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             LandscapeCheck.Checked = PageSetupDialog1.PageSettings.Landscape
             ' Converts hundredths of an inch to millimetres: 100 × 0.254 = 25.4, which CInt rounds
             ' to 25.
