@@ -131,14 +131,14 @@ Friend Class FrmWinP
         ' landscape, paper size and printable area from the field, not from the document printed
         ' here.
         Dim PrintDocument1 As PrintDocument
-        Dim timer1 As Int32 = 0
-        Dim spanc As Int32 = 1
+        Dim startTime As Int32 = 0
+        Dim waitSeconds As Int32 = 1
         ' Hiding the form and pumping messages lets the screen repaint without this window before
-        ' capture. timer1 holds Timer rounded to whole seconds, so the wait lasts about 0.5 to 1.5
-        ' s.
+        ' capture. startTime holds Timer rounded to whole seconds, so the wait lasts about 0.5 to
+        ' 1.5 s.
         Me.Visible = False
-        timer1 = Timer
-        While Timer < timer1 + spanc And Timer > timer1 - spanc
+        startTime = Timer
+        While Timer < startTime + waitSeconds And Timer > startTime - waitSeconds
             Application.DoEvents()
         End While
 
@@ -190,12 +190,12 @@ Friend Class FrmWinP
     Private Sub MenuPrinting_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPrinting.Click, PrintButton.Click
         Dim cpys As Int16
         Dim PrintDocument1 As PrintDocument
-        Dim timer1 As Int32 = 0
-        Dim spanc As Int32 = 1
+        Dim startTime As Int32 = 0
+        Dim waitSeconds As Int32 = 1
 
         Me.Visible = False
-        timer1 = Timer
-        While Timer < timer1 + spanc And Timer > timer1 - spanc
+        startTime = Timer
+        While Timer < startTime + waitSeconds And Timer > startTime - waitSeconds
             Application.DoEvents()
         End While
 
